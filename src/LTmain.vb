@@ -1213,6 +1213,8 @@ Public Class LTmain
         Call ComPortClose()
         Call ComPortOpen()
 
+        Call RcvBuffSetDelimiterString(UserSettings.NewLineString)
+
     End Sub
 
 #End Region

@@ -168,6 +168,47 @@ Public Class ReplaceSettings
     End Sub
 
     ''' <summary>
+    ''' The reverse of Load: row I becomes rule I + 1. Then the check lists are rebuilt from the enabled
+    ''' rules in grid order, each in the list of its From port, with 0 after the last.
+    ''' </summary>
+    Private Sub ReplaceSet_Click(sender As Object, e As EventArgs)
+        Dim I As Integer
+        Dim COMACount As Integer = 0
+        Dim COMBCount As Integer = 0
+
+        For I = 0 To 9
+            ' An empty cell gives False or "". Only "COM B" gives a From of 1, and only "COM A" a
+            ' To of 0.
+            NewUserSettings(I + 1) = If(ReplaceSettingsGrid.Rows(I).Cells(1).Value, False)
+            NewUserSettings.ReplaceFrom(I + 1) = If(ReplaceSettingsGrid.Rows(I).Cells(2).Value = "COM B", 1, 0)
+            NewUserSettings.ReplacePattern(I + 1) = If(ReplaceSettingsGrid.Rows(I).Cells(3).Value, "")
+            NewUserSettings.ReplaceBefore(I + 1) = If(ReplaceSettingsGrid.Rows(I).Cells(4).Value, "")
+            NewUserSettings.ReplaceAfter(I + 1) = If(ReplaceSettingsGrid.Rows(I).Cells(5).Value, "")
+            NewUserSettings.ReplaceTo(I + 1) = If(ReplaceSettingsGrid.Rows(I).Cells(6).Value = "COM A", 0, 1)
+
+            If NewUserSettings(I + 1) Then
+                If NewUserSettings.ReplaceFrom(I + 1) = 1 Then
+                    NewUserSettings.ReplaceCOMBChkList(COMBCount) = I + 1
+                    COMBCount += 1
+                Else
+                    NewUserSettings.ReplaceCOMAChkList(COMACount) = I + 1
+                    COMACount += 1
+                End If
+            End If
+        Next
+
+        For I = COMACount To 10
+            NewUserSettings.ReplaceCOMAChkList(I) = 0
+        Next
+        For I = COMBCount To 10
+            NewUserSettings.ReplaceCOMBChkList(I) = 0
+        Next
+
+        Me.Close()
+
+    End Sub
+
+    ''' <summary>
     ''' Grid edits stay in the cells, so closing here leaves NewUserSettings untouched.
     ''' </summary>
     Private Sub ReplaceCancel_Click(sender As Object, e As EventArgs) Handles ReplaceCancel.Click
