@@ -28,13 +28,13 @@ Public Class LTmain
         COMBバイナリログ開始ToolStripMenuItem.Visible = False
         COMBバイナリログ終了ToolStripMenuItem.Visible = False
 
-        ' The grid gets a fixed set of 1025 empty rows and starts scrolled to the last one.
+        ' The grid gets a fixed set of 1025 empty rows and starts scrolled to its last page.
         ' MsgAreaRefresh treats "last row visible" as live mode.
         For i As Integer = 1 To 1024 + 1
             MsgArea.Rows.Add()
         Next
 
-        MsgArea.FirstDisplayedScrollingRowIndex = MsgArea.Rows.Count - 1
+        MsgArea.FirstDisplayedScrollingRowIndex = MsgArea.Rows.Count - MsgArea.DisplayedRowCount(False)
 
         ' System settings must be loaded first. The font, the send history and the display buffer
         ' below all read from them.

@@ -140,10 +140,11 @@ Namespace Global.System.IO.Ports
             End SyncLock
         End Sub
 
-        ' Waits for bytes on the device, queues them and raises DataReceived on this thread. A read
+        ' Waits for bytes on the device, queues them and raises DataReceived on this thread, at most
+        ' 1024 bytes an event, so a handler that reads 1024 at a time leaves nothing behind. A read
         ' error or end of file means the device went away, and the port closes itself.
         Private Sub ReadLoop(Fd As Integer, Token As Object)
-            Dim Chunk(4095) As Byte
+            Dim Chunk(1023) As Byte
             Dim Waiting As PollFd
             Waiting.Fd = Fd
             Waiting.Events = POLLIN
