@@ -34,6 +34,17 @@ Friend NotInheritable Class Program
             "<UserSettings><COMA_port>" & COMA & "</COMA_port><COMB_port>" & COMB & "</COMB_port>" & More & "</UserSettings>")
     End Sub
 
+    Public A As Device
+    Public B As Device
+
+    ''' <summary>Starts the program with COM A and, unless WithCOMB is False, COM B on new devices, and CR as the newline.</summary>
+    Public Sub StartRelay(Optional More As String = "", Optional WithCOMB As Boolean = True)
+        A = NewDevice("devA")
+        B = If(WithCOMB, NewDevice("devB"), Nothing)
+        WriteSettings(A.Port, If(WithCOMB, B.Port, "None"), "<NewLine>0</NewLine>" & More)
+        Start()
+    End Sub
+
     Public Sub Start()
         Runner = New Threading.Thread(Sub() GetType(LTmain).Assembly.EntryPoint.Invoke(Nothing, New Object() {New String() {}}))
         Runner.SetApartmentState(Threading.ApartmentState.STA)
@@ -61,6 +72,21 @@ Friend NotInheritable Class Program
     ''' <summary>Starts the action on the program's thread without waiting, for a modal dialog.</summary>
     Public Sub UiLater(Action As Action)
         Form.BeginInvoke(Action)
+    End Sub
+
+    ''' <summary>
+    ''' Answers the dialog that the program shows as a person would: types FileName into a file
+    ''' dialog's name box, if given, and clicks the button that says ButtonText.
+    ''' </summary>
+    Public Sub Answer(ButtonText As String, Optional FileName As String = Nothing)
+        Dim Button As Button = WaitFor(Function() Ui(Function() Application.OpenForms.Cast(Of Form)().Where(Function(F) F IsNot Form).SelectMany(Function(F) F.Controls.OfType(Of Button)()).FirstOrDefault(Function(B) B.Text = ButtonText AndAlso B.Visible)))
+        Ui(Sub()
+               If FileName IsNot Nothing Then
+                   Dim Label As Label = Button.Parent.Controls.OfType(Of Label)().First(Function(L) L.Text = "File name:")
+                   Button.Parent.Controls.OfType(Of ComboBox)().OrderBy(Function(C) Math.Abs(C.Top - Label.Top)).First().Text = FileName
+               End If
+               Button.PerformClick()
+           End Sub)
     End Sub
 
     ''' <summary>Waits up to five seconds for the getter to give something other than its default.</summary>
@@ -109,6 +135,8 @@ Friend NotInheritable Class Device
     End Sub
 
     Public Sub Plug()
+        File.Delete(Port)
+        File.Delete(FarEnd)
         Socat = Process.Start("socat", "pty,raw,echo=0,link=" & Port & " pty,raw,echo=0,link=" & FarEnd)
         Program.WaitFor(Function() File.Exists(Port) AndAlso File.Exists(FarEnd))
         Stream = New FileStream(FarEnd, FileMode.Open, FileAccess.ReadWrite, FileShare.ReadWrite, 1)
@@ -130,6 +158,12 @@ Friend NotInheritable Class Device
         Reader.IsBackground = True
         Reader.Start()
     End Sub
+
+    ''' <summary>The pseudo-terminal that Port links to, as the port settings dialog lists it.</summary>
+    Public Function DeviceName() As String
+        Dim Readlink As Process = Process.Start(New ProcessStartInfo("readlink", Port) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Return Readlink.StandardOutput.ReadToEnd().Trim()
+    End Function
 
     Public Sub Unplug()
         If Socat.HasExited = False Then Socat.Kill()
