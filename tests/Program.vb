@@ -46,13 +46,16 @@ Friend NotInheritable Class Program
     End Sub
 
     Public Sub Start()
+        Dim Earlier As LTmain = Application.OpenForms.OfType(Of LTmain)().FirstOrDefault()
         Runner = New Threading.Thread(Sub() GetType(LTmain).Assembly.EntryPoint.Invoke(Nothing, New Object() {New String() {}}))
         Runner.SetApartmentState(Threading.ApartmentState.STA)
         Runner.IsBackground = True
         Runner.Start()
-        Form = WaitFor(Function() Application.OpenForms.OfType(Of LTmain)().FirstOrDefault(Function(F) F.Visible))
-        ' Load ends by opening the ports, which fills in the status bar.
-        WaitFor(Function() Ui(Function() Form.COMAStatus.Text <> ""))
+        Form = WaitFor(Function() Application.OpenForms.OfType(Of LTmain)().FirstOrDefault(Function(F) F.Visible AndAlso F IsNot Earlier))
+        ' Load adds the monitor's rows first and ends by opening the ports, which fills in the status bar.
+        WaitFor(Function() Ui(Function() Form.MsgArea.Rows.Count = 1025 AndAlso Form.COMAStatus.Text <> ""))
+        ' The display buffer is module state that outlives a run; a new process starts with it empty.
+        Ui(Sub() DspBuffClear())
     End Sub
 
     ''' <summary>The monitor's rows that hold text, top to bottom.</summary>
