@@ -105,7 +105,7 @@ Friend NotInheritable Class Program
     ''' <summary>Closes the main window as 終了 does and waits for the program to end.</summary>
     Public Sub Close()
         If Runner IsNot Nothing AndAlso Runner.IsAlive Then
-            Ui(Sub() Form.Close())
+            Ui(Sub() Form.終了XToolStripMenuItem.PerformClick())
             Runner.Join(10000)
         End If
     End Sub
