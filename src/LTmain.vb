@@ -35,6 +35,9 @@ Public Class LTmain
         Next
 
         MsgArea.FirstDisplayedScrollingRowIndex = MsgArea.Rows.Count - MsgArea.DisplayedRowCount(False)
+        ' Under Mono the property above does not move the view; making the last row current does.
+        ' DspBuffInit clears the current cell again.
+        MsgArea.CurrentCell = MsgArea.Rows(MsgArea.Rows.Count - 1).Cells(0)
 
         ' System settings must be loaded first. The font, the send history and the display buffer
         ' below all read from them.
