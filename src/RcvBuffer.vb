@@ -25,6 +25,11 @@ Module RcvBuffer
     Dim RcvBuffDelimiterString As String = ControlChars.Cr
     Dim RcvBuffDelimiterCRLF As Boolean = False
     ''' <summary>
+    ''' Guards both buffers between the serial ports' reading threads and the UI thread. LTmain, named
+    ''' from another thread, is that thread's own default instance, so it cannot serve as the lock.
+    ''' </summary>
+    ReadOnly RcvBuffLock As New Object
+    ''' <summary>
     ''' バッファの初期化要求関数
     ''' </summary>
     Public Sub RcvBuffInit()
@@ -38,7 +43,7 @@ Module RcvBuffer
     ''' </summary>
     Public Sub RcvBuffAClear()
         Dim i As Integer
-        SyncLock LTmain
+        SyncLock RcvBuffLock
             ' The loop runs to &H10000 inclusive so that every element of the array is zeroed.
             For i = 0 To &H10000
                 RcvBufferA(i) = 0
@@ -55,7 +60,7 @@ Module RcvBuffer
     ''' </summary>
     Public Sub RcvBuffBClear()
         Dim i As Integer
-        SyncLock LTmain
+        SyncLock RcvBuffLock
             For i = 0 To &H10000
                 RcvBufferB(i) = 0
             Next
@@ -71,7 +76,7 @@ Module RcvBuffer
     ''' </summary>
     ''' <returns>受信バッファAの未処理データの量</returns>
     Public Function RcvBuffARemain() As Integer
-        SyncLock LTmain
+        SyncLock RcvBuffLock
             If RcvBuffAStart = RcvBuffAEnd Then
                 Return (0)
 
@@ -96,7 +101,7 @@ Module RcvBuffer
     ''' </summary>
     ''' <returns>受信バッファBの未処理データの量</returns>
     Public Function RcvBuffBRemain() As Integer
-        SyncLock LTmain
+        SyncLock RcvBuffLock
             If RcvBuffBStart = RcvBuffBEnd Then
                 Return (0)
 
@@ -127,7 +132,7 @@ Module RcvBuffer
         If BufferLen = 0 Then
             Return True
         Else
-            SyncLock LTmain
+            SyncLock RcvBuffLock
                 For i = 1 To BufferLen
                     j = RcvBuffAEnd + 1
                     If j = &H10000 Then j = 0
@@ -184,7 +189,7 @@ Module RcvBuffer
         If BufferLen = 0 Then
             Return True
         Else
-            SyncLock LTmain
+            SyncLock RcvBuffLock
                 For i = 1 To BufferLen
                     j = RcvBuffBEnd + 1
                     If j = &H10000 Then j = 0
@@ -239,7 +244,7 @@ Module RcvBuffer
             If RcvBuffARemain() = 0 Then
                 Return False
             Else
-                SyncLock LTmain
+                SyncLock RcvBuffLock
                     Dim bbuff(4096) As Byte
                     i = 0
                     bcnt = 0
@@ -297,7 +302,7 @@ Module RcvBuffer
             If RcvBuffBRemain() = 0 Then
                 Return False
             Else
-                SyncLock LTmain
+                SyncLock RcvBuffLock
                     Dim bbuff(4096) As Byte
                     i = 0
                     bcnt = 0
@@ -345,7 +350,7 @@ Module RcvBuffer
         If RcvBuffARemain() = 0 Then
             Return False
         End If
-        SyncLock LTmain
+        SyncLock RcvBuffLock
             Dim bbuff(4096) As Byte
             i = 0
             Dim bcnt As Integer = 0
@@ -387,7 +392,7 @@ Module RcvBuffer
         If RcvBuffBRemain() = 0 Then
             Return False
         End If
-        SyncLock LTmain
+        SyncLock RcvBuffLock
             Dim bbuff(4096) As Byte
             i = 0
             Dim bcnt As Integer = 0

@@ -11,7 +11,7 @@ Public Class LogTests
 
             P.A.Send("logged" & vbCr)
             P.B.WaitFor(vbCr)
-            Assert.Matches(" \d\d:\d\d:\d\d:\d\d\d COM> logged\[CR\]" & Environment.NewLine & "$", Program.WaitFor(Function() If(File.Exists(LogFile), File.ReadAllText(LogFile), Nothing)))
+            Assert.Matches(" \d\d:\d\d:\d\d:\d\d\d COM> logged\[CR\]" & Environment.NewLine & "$", Program.FileText(LogFile, "logged[CR]" & Environment.NewLine))
 
             P.UiLater(Sub() P.Form.テキストログ終了ToolStripMenuItem.PerformClick())
             P.Answer("Yes")

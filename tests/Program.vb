@@ -46,12 +46,14 @@ Friend NotInheritable Class Program
     End Sub
 
     Public Sub Start()
-        Dim Earlier As LTmain = Application.OpenForms.OfType(Of LTmain)().FirstOrDefault()
+        ' Forms of earlier runs may still be listed; this run's is the one that was not. Until Mono
+        ' has noted the thread that made its handle, Invoke would run on the calling thread.
+        Dim Earlier As List(Of LTmain) = Application.OpenForms.OfType(Of LTmain)().ToList()
         Runner = New Threading.Thread(Sub() GetType(LTmain).Assembly.EntryPoint.Invoke(Nothing, New Object() {New String() {}}))
         Runner.SetApartmentState(Threading.ApartmentState.STA)
         Runner.IsBackground = True
         Runner.Start()
-        Form = WaitFor(Function() Application.OpenForms.OfType(Of LTmain)().FirstOrDefault(Function(F) F.Visible AndAlso F IsNot Earlier))
+        Form = WaitFor(Function() Application.OpenForms.OfType(Of LTmain)().FirstOrDefault(Function(F) F.InvokeRequired AndAlso Not Earlier.Contains(F)))
         ' Load adds the monitor's rows first and ends by opening the ports, which fills in the status bar.
         WaitFor(Function() Ui(Function() Form.MsgArea.Rows.Count = 1025 AndAlso Form.COMAStatus.Text <> ""))
         ' The display buffer is module state that outlives a run; a new process starts with it empty.
@@ -100,6 +102,12 @@ Friend NotInheritable Class Program
             If Not EqualityComparer(Of T).Default.Equals(Value, Nothing) OrElse Now > Until Then Return Value
             Threading.Thread.Sleep(20)
         Loop
+    End Function
+
+    ''' <summary>Waits until the file holds Expected, and returns what it holds.</summary>
+    Public Shared Function FileText(FileName As String, Expected As String) As String
+        WaitFor(Function() File.Exists(FileName) AndAlso File.ReadAllText(FileName).Contains(Expected))
+        Return If(File.Exists(FileName), File.ReadAllText(FileName), "")
     End Function
 
     ''' <summary>Closes the main window as 終了 does and waits for the program to end.</summary>

@@ -7,14 +7,14 @@ Public Class SettingsFileTests
             Dim Saved As String = Path.Combine(P.Folder, "saved.xml")
             P.UiLater(Sub() P.Form.名前を付けて設定を保存ToolStripMenuItem.PerformClick())
             P.Answer("Save", Saved)
-            Assert.Contains("<COMA_port>" & P.A.Port & "</COMA_port>", Program.WaitFor(Function() If(File.Exists(Saved), File.ReadAllText(Saved), Nothing)))
+            Assert.Contains("<COMA_port>" & P.A.Port & "</COMA_port>", Program.FileText(Saved, "</UserSettings>"))
 
             ' A file with LF as its newline: the receive buffers must split lines at LF once it is loaded.
             Dim LineFeed As String = Path.Combine(P.Folder, "lf.xml")
             File.WriteAllText(LineFeed, File.ReadAllText(Saved).Replace("<NewLine>0</NewLine>", "<NewLine>1</NewLine>"))
             P.UiLater(Sub() P.Form.設定を読み込むToolStripMenuItem.PerformClick())
             P.Answer("Open", LineFeed)
-            Program.WaitFor(Function() P.Ui(Function() P.Form.UserSettings.NewLine = 1 AndAlso P.Form.COMStatus.Enabled))
+            Program.WaitFor(Function() P.Ui(Function() P.Form.UserSettings.NewLine = 1))
             Threading.Thread.Sleep(300)
             P.A.Send("a" & vbLf & "b" & vbLf)
             P.B.WaitFor("b" & vbLf)
