@@ -15,6 +15,8 @@ Friend NotInheritable Class Program
     Public Sub New()
         Directory.CreateDirectory(Folder)
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Folder)
+        ' A file dialog with no initial folder starts on the desktop, and Mono's refuses a missing one.
+        Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", Folder)
     End Sub
 
     ''' <summary>A settings file's path as the program writes it.</summary>
@@ -112,10 +114,12 @@ Friend NotInheritable Class Program
 
     ''' <summary>Closes the main window as 終了 does and waits for the program to end.</summary>
     Public Sub Close()
-        If Runner IsNot Nothing AndAlso Runner.IsAlive Then
+        For Attempt As Integer = 1 To 5
+            If Runner Is Nothing OrElse Not Runner.IsAlive Then Exit Sub
+            ' A click that lands while a dialog's modal loop is still unwinding closes nothing.
             Ui(Sub() Form.終了XToolStripMenuItem.PerformClick())
-            Runner.Join(10000)
-        End If
+            Runner.Join(2000)
+        Next
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -123,6 +127,7 @@ Friend NotInheritable Class Program
         For Each Item As Device In Devices
             Item.Unplug()
         Next
+        Directory.Delete(Folder, True)
     End Sub
 
 End Class
