@@ -38,7 +38,8 @@ Public Class DialogTests
                      Dialog.BaudRate.SelectedItem = "300"
                      Dialog.CancelComSettings.PerformClick()
                  End Sub)
-            Program.WaitFor(Function() P.Ui(Function() Not Dialog.Visible))
+            ' The handler closes the dialog for good once its modal loop is over.
+            Assert.True(Program.WaitFor(Function() P.Ui(Function() Dialog.IsDisposed)))
             Assert.Equal(115200, P.Ui(Function() P.Form.UserSettings.BaudRate))
         End Using
     End Sub

@@ -114,12 +114,10 @@ Friend NotInheritable Class Program
 
     ''' <summary>Closes the main window as 終了 does and waits for the program to end.</summary>
     Public Sub Close()
-        For Attempt As Integer = 1 To 5
-            If Runner Is Nothing OrElse Not Runner.IsAlive Then Exit Sub
-            ' A click that lands while a dialog's modal loop is still unwinding closes nothing.
+        If Form IsNot Nothing AndAlso Runner.IsAlive Then
             Ui(Sub() Form.終了XToolStripMenuItem.PerformClick())
-            Runner.Join(2000)
-        Next
+            Runner.Join(10000)
+        End If
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
