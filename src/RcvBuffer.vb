@@ -343,7 +343,8 @@ Module RcvBuffer
     Public Function RcvBuffAGetRemain(ByRef Buffer As String) As Boolean
         ' Like Getline, but it also stops when the buffer runs empty. This lets trailing data
         ' without a line ending be read, up to 1024 bytes per call. If it stops on a delimiter,
-        ' that delimiter is consumed and counted down.
+        ' that delimiter is consumed and counted down; if it stops on an empty buffer, the slot at
+        ' End holds no data and is left alone.
         Dim i As Integer
         Dim buff As Byte
         buff = 0
@@ -366,7 +367,7 @@ Module RcvBuffer
                 i = i + 1
             Loop
 
-            If (RcvBuffDelimiterCRLF = True And buff = &HD And RcvBufferA(RcvBuffAStart) = RcvBuffDelimiter) Or (RcvBuffDelimiterCRLF = False And RcvBufferA(RcvBuffAStart) = RcvBuffDelimiter) Then
+            If RcvBuffAStart <> RcvBuffAEnd And ((RcvBuffDelimiterCRLF = True And buff = &HD And RcvBufferA(RcvBuffAStart) = RcvBuffDelimiter) Or (RcvBuffDelimiterCRLF = False And RcvBufferA(RcvBuffAStart) = RcvBuffDelimiter)) Then
                 RcvBuffADelimiterNum = RcvBuffADelimiterNum - 1
                 bbuff(i) = RcvBufferA(RcvBuffAStart)
                 RcvBuffAStart = RcvBuffAStart + 1
@@ -408,7 +409,7 @@ Module RcvBuffer
                 i = i + 1
             Loop
 
-            If (RcvBuffDelimiterCRLF = True And buff = &HD And RcvBufferB(RcvBuffBStart) = RcvBuffDelimiter) Or (RcvBuffDelimiterCRLF = False And RcvBufferB(RcvBuffBStart) = RcvBuffDelimiter) Then
+            If RcvBuffBStart <> RcvBuffBEnd And ((RcvBuffDelimiterCRLF = True And buff = &HD And RcvBufferB(RcvBuffBStart) = RcvBuffDelimiter) Or (RcvBuffDelimiterCRLF = False And RcvBufferB(RcvBuffBStart) = RcvBuffDelimiter)) Then
                 RcvBuffBDelimiterNum = RcvBuffBDelimiterNum - 1
                 bbuff(i) = RcvBufferB(RcvBuffBStart)
                 RcvBuffBStart = RcvBuffBStart + 1
@@ -434,21 +435,24 @@ Module RcvBuffer
     ''' </summary>
     ''' <param name="DelimiterString">ラインセパレーター文字列</param>
     Public Sub RcvBuffSetDelimiterString(ByVal DelimiterString As String)
-        RcvBuffDelimiterString = DelimiterString
-        ' Only the last character is stored as the delimiter byte. An empty string makes Asc
-        ' throw, and a character code above 255 makes CByte throw.
-        RcvBuffSetDelimiter(CByte(Asc(Right(DelimiterString, 1))))
-        ' Stored counts were made under the old delimiter, so both buffers are emptied before the
-        ' new one applies.
-        RcvBuffAClear()
-        RcvBuffBClear()
-        ' CRLF mode is used only for the exact string vbCrLf. Any other string ends lines on its
-        ' last character alone.
-        If DelimiterString = vbCrLf Then
-            RcvBuffDelimiterCRLF = True
-        Else
-            RcvBuffDelimiterCRLF = False
-        End If
+        ' The lock keeps the reading threads from appending until the delimiter and its mode agree.
+        SyncLock RcvBuffLock
+            RcvBuffDelimiterString = DelimiterString
+            ' Only the last character is stored as the delimiter byte. An empty string makes Asc
+            ' throw, and a character code above 255 makes CByte throw.
+            RcvBuffSetDelimiter(CByte(Asc(Right(DelimiterString, 1))))
+            ' Stored counts were made under the old delimiter, so both buffers are emptied before the
+            ' new one applies.
+            RcvBuffAClear()
+            RcvBuffBClear()
+            ' CRLF mode is used only for the exact string vbCrLf. Any other string ends lines on its
+            ' last character alone.
+            If DelimiterString = vbCrLf Then
+                RcvBuffDelimiterCRLF = True
+            Else
+                RcvBuffDelimiterCRLF = False
+            End If
+        End SyncLock
     End Sub
 
     ''' <summary>

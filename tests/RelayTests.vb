@@ -32,6 +32,28 @@ Public Class RelayTests
     End Sub
 
     <Fact>
+    Public Sub AfterTheBuffersWrapAFlushedTailTakesNoOldLineEnding()
+        Using P As New Program()
+            P.StartRelay()
+            ' "a" and its CR fill slots 0 and 1; the x's run to the end of each ring, which leaves
+            ' the CR of the first lap in the slot after the tail "b".
+            For Each Pair As Device() In {New Device() {P.A, P.B}, New Device() {P.B, P.A}}
+                Pair(0).Send("a" & vbCr)
+                Pair(1).WaitFor(vbCr)
+                Pair(0).Send(New String("x"c, 65534))
+            Next
+            For Each Pair As Device() In {New Device() {P.A, P.B}, New Device() {P.B, P.A}}
+                Program.WaitFor(Function() Pair(1).Text.Length = 65536, 20)
+                Pair(0).Send("b")
+                Program.WaitFor(Function() Pair(1).Text.Length >= 65537)
+                Threading.Thread.Sleep(300)
+                Assert.Equal(65537, Pair(1).Text.Length)
+                Assert.EndsWith("xb", Pair(1).Text)
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub XonXoffBytesGoStraightAcrossAndStayOutOfTheLine()
         Using P As New Program()
             P.StartRelay("<XonXoffHandshake>true</XonXoffHandshake>")
