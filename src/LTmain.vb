@@ -700,13 +700,13 @@ Public Class LTmain
             FileName = SystemSettings.UserSettingsFile
         End If
 
-        ' A missing or unreadable file leaves the current UserSettings in place without a message,
-        ' and NewLineString is not derived again.
+        ' A missing or unreadable file leaves the current UserSettings in place, and NewLineString
+        ' is not derived again. Only a file that the user chose is reported.
         Try
 
-            Dim sr As New System.IO.StreamReader(FileName, New Text.UTF8Encoding(False))
-            UserSettings = DirectCast(xSerializer.Deserialize(sr), UserSettings)
-            sr.Close()
+            Using sr As New System.IO.StreamReader(FileName, New Text.UTF8Encoding(False))
+                UserSettings = DirectCast(xSerializer.Deserialize(sr), UserSettings)
+            End Using
 
             ' 改行コードの設定から改行文字列を得る
             Select Case UserSettings.NewLine
@@ -720,6 +720,7 @@ Public Class LTmain
             End Select
 
         Catch ex As Exception
+            If Not DefaultSettings Then MessageBox.Show("設定を読み込めません。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Hand)
         End Try
 
     End Sub
@@ -730,12 +731,12 @@ Public Class LTmain
 
         Try
 
-            Dim sr As New System.IO.StreamReader(SystemSettingsFileName, New Text.UTF8Encoding(False))
+            Using sr As New System.IO.StreamReader(SystemSettingsFileName, New Text.UTF8Encoding(False))
 
-            ' A failure keeps the SystemSettings built by its constructor, and startup continues
-            ' with those values.
-            SystemSettings = DirectCast(xSerializer.Deserialize(sr), SystemSettings)
-            sr.Close()
+                ' A failure keeps the SystemSettings built by its constructor, and startup continues
+                ' with those values.
+                SystemSettings = DirectCast(xSerializer.Deserialize(sr), SystemSettings)
+            End Using
 
         Catch ex As Exception
         End Try
