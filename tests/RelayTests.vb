@@ -37,12 +37,13 @@ Public Class RelayTests
             P.StartRelay()
             ' "a" and its CR fill slots 0 and 1; the x's run to the end of each ring, which leaves
             ' the CR of the first lap in the slot after the tail "b".
-            For Each Pair As Device() In {New Device() {P.A, P.B}, New Device() {P.B, P.A}}
+            Dim Pairs As Device()() = {New Device() {P.A, P.B}, New Device() {P.B, P.A}}
+            For Each Pair As Device() In Pairs
                 Pair(0).Send("a" & vbCr)
                 Pair(1).WaitFor(vbCr)
                 Pair(0).Send(New String("x"c, 65534))
             Next
-            For Each Pair As Device() In {New Device() {P.A, P.B}, New Device() {P.B, P.A}}
+            For Each Pair As Device() In Pairs
                 Program.WaitFor(Function() Pair(1).Text.Length = 65536, 20)
                 Pair(0).Send("b")
                 Program.WaitFor(Function() Pair(1).Text.Length >= 65537)
