@@ -1137,7 +1137,7 @@ Public Class LTmain
 
     End Sub
 
-    Private Sub COMBバイナリログ開始GToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles COMBバイナリログ終了ToolStripMenuItem.Click
+    Private Sub COMBバイナリログ終了ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles COMBバイナリログ終了ToolStripMenuItem.Click
 
         If MsgBoxResult.Yes =
             MsgBox(My.Resources.StringResource.StopBinaryLogCOMB,
@@ -1188,7 +1188,7 @@ Public Class LTmain
 
     End Sub
 
-    Private Sub 設定を読み込むToolStripMenuItem_Click_1(sender As Object, e As EventArgs) Handles 設定を読み込むToolStripMenuItem.Click
+    Private Sub 設定を読み込むToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 設定を読み込むToolStripMenuItem.Click
 
         Using FileDialog1 = New OpenFileDialog
 
