@@ -259,7 +259,7 @@ Module DspBuffer
 
         ' The tags contain no character from the Before table, so a later Replace never
         ' rewrites an earlier tag. The order of the calls does not change the result.
-        ReplacedBuffer = Buffer.Substring(0, Buffer.Length).Replace(ReplaceCtrlCodeBefore(0), ReplaceCtrlCodeAfter(0))
+        ReplacedBuffer = Buffer.Replace(ReplaceCtrlCodeBefore(0), ReplaceCtrlCodeAfter(0))
         ReplacedBuffer = ReplacedBuffer.Replace(ReplaceCtrlCodeBefore(1), ReplaceCtrlCodeAfter(1)).Replace(ReplaceCtrlCodeBefore(2), ReplaceCtrlCodeAfter(2))
         ReplacedBuffer = ReplacedBuffer.Replace(ReplaceCtrlCodeBefore(3), ReplaceCtrlCodeAfter(3)).Replace(ReplaceCtrlCodeBefore(4), ReplaceCtrlCodeAfter(4))
         ReplacedBuffer = ReplacedBuffer.Replace(ReplaceCtrlCodeBefore(5), ReplaceCtrlCodeAfter(5)).Replace(ReplaceCtrlCodeBefore(6), ReplaceCtrlCodeAfter(6))

@@ -105,19 +105,16 @@ Public Class LTmain
     ''' </summary>
     Private Function SendMsgToCOMA(MsgLineType As DspBuffer.LineType, buffer As String) As Boolean
 
-        Dim SendBuffer As String
         Dim Result As Boolean = True
-
-        SendBuffer = buffer
 
         If COMA.IsOpen Then
 
             Try
-                COMA.Write(SendBuffer)
+                COMA.Write(buffer)
 
                 If MsgLineType = DspBuffer.LineType.KeyIn Then
-                    DspBuffAppend(DspBuffer.ComDirection.COMBtoA, MsgLineType, SendBuffer)
-                    TextLogWrite(DspBuffer.ComDirection.COMBtoA, MsgLineType, SendBuffer)
+                    DspBuffAppend(DspBuffer.ComDirection.COMBtoA, MsgLineType, buffer)
+                    TextLogWrite(DspBuffer.ComDirection.COMBtoA, MsgLineType, buffer)
                 End If
 
             Catch ex As TimeoutException
@@ -139,19 +136,16 @@ Public Class LTmain
 
     Private Function SendMsgToCOMB(MsgLineType As DspBuffer.LineType, buffer As String) As Boolean
 
-        Dim SendBuffer As String
         Dim Result As Boolean = True
-
-        SendBuffer = buffer
 
         If COMB.IsOpen Then
 
             Try
-                COMB.Write(SendBuffer)
+                COMB.Write(buffer)
 
                 If MsgLineType = DspBuffer.LineType.KeyIn Then
-                    DspBuffAppend(DspBuffer.ComDirection.COMAtoB, MsgLineType, SendBuffer)
-                    TextLogWrite(DspBuffer.ComDirection.COMAtoB, MsgLineType, SendBuffer)
+                    DspBuffAppend(DspBuffer.ComDirection.COMAtoB, MsgLineType, buffer)
+                    TextLogWrite(DspBuffer.ComDirection.COMAtoB, MsgLineType, buffer)
                 End If
 
             Catch ex As TimeoutException
@@ -533,9 +527,9 @@ Public Class LTmain
 
         Dim StatusText As String
 
-        ' BaudRate must parse as an integer or this throws. Rates of 10000 and above are shown in
-        ' thousands with one decimal, so 115200 shows as "115.2K" and 9600 as "9600".
-        If Integer.Parse(UserSettings.BaudRate) >= 10000 Then
+        ' Rates of 10000 and above are shown in thousands with one decimal, so 115200 shows as
+        ' "115.2K" and 9600 as "9600".
+        If UserSettings.BaudRate >= 10000 Then
             StatusText = "," & (UserSettings.BaudRate / 1000).ToString("F1") & "K,"
         Else
             StatusText = "," & UserSettings.BaudRate & ","
