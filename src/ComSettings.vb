@@ -209,9 +209,9 @@ Public Class ComSettings
 
         '行終端
         Select Case NewUserSettings.NewLine
-            Case 1
+            Case EnumNewLine.NewLineLF
                 NewLine.SelectedIndex = 1
-            Case 2
+            Case EnumNewLine.NewLineCRLF
                 NewLine.SelectedIndex = 2
             Case Else
                 NewLine.SelectedIndex = 0
@@ -300,13 +300,13 @@ Public Class ComSettings
             ' NewLine and NewLineString are set together so that the code and the terminator
             ' agree, and index 0 means CR.
             Case 1
-                NewUserSettings.NewLine = 1
+                NewUserSettings.NewLine = EnumNewLine.NewLineLF
                 NewUserSettings.NewLineString = ControlChars.Lf
             Case 2
-                NewUserSettings.NewLine = 2
+                NewUserSettings.NewLine = EnumNewLine.NewLineCRLF
                 NewUserSettings.NewLineString = ControlChars.CrLf
             Case Else
-                NewUserSettings.NewLine = 0
+                NewUserSettings.NewLine = EnumNewLine.NewLineCR
                 NewUserSettings.NewLineString = ControlChars.Cr
         End Select
         '行終端タイムアウト

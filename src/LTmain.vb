@@ -704,9 +704,9 @@ Public Class LTmain
 
             ' 改行コードの設定から改行文字列を得る
             Select Case UserSettings.NewLine
-                Case 1 'LF
+                Case EnumNewLine.NewLineLF
                     UserSettings.NewLineString = vbLf
-                Case 2 ' CR+LF
+                Case EnumNewLine.NewLineCRLF
                     UserSettings.NewLineString = vbCrLf
                 ' Any other value, including 0, gives CR.
                 Case Else

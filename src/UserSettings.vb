@@ -52,8 +52,8 @@ Public Class UserSettings
         mHandShake = 0
 
         ' These are set directly, bypassing the NewLine setter, so the two must be matched by
-        ' hand: 2 is NewLineCRLF and goes with vbCrLf.
-        mNewLine = 2
+        ' hand: NewLineCRLF goes with vbCrLf.
+        mNewLine = EnumNewLine.NewLineCRLF
         mNewLineString = vbCrLf
         mNewLineTimeout = 1000
         ' This is passed to Encoding.GetEncoding when the text log opens, so it must be a name
